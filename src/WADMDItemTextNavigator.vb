@@ -118,9 +118,9 @@ Partial Public Class WADMDItemTextNavigator
         End With
         'zeigt die letzte selektierte position im document wenn vorhanden
         mUpdateByMe = True
-        Call SelectItemTagInCombo(ilastselectedTagloc, ilastselectedIndex)
         ' Minimum is -(count-1), so 5 items give -4 and an empty list gives 0.
         nudMDItem.Minimum = Math.Min(-cmbMDItems.Items.Count + 1, 0)
+        Call SelectItemTagInCombo(ilastselectedTagloc, ilastselectedIndex)
         mUpdateByMe = False
         cmbMDItems.EndUpdate()
         cmbMDItems.Invalidate()
