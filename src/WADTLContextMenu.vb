@@ -7,11 +7,10 @@ Public Class WADTLContextMenu
     End Sub
 
     ''' <summary>
-    ''' Writes the path of the innermost tag at iPos of iText, then the position where that path
-    ''' leads back to in the editor.
+    ''' Writes the path of the innermost tag at iPos of iText, found in the tree last built from
+    ''' iText, then the position where that path leads back to in the editor.
     ''' </summary>
     Public Sub TestReverseParsing(ByVal iPos As Integer, ByVal iText As String, ByVal iWriter As IO.TextWriter)
-        WADTLSimpleParse.BuildTree(iText)
         Dim token As WADTLSimpleParseToken = WADTagLocator.LocateTagToken(WADTLSimpleParse.OffsetList.OrgPosToCleansedPos(iPos), WADTLSimpleParse.ParseTreeRoot)
         If token Is Nothing OrElse token Is WADTLSimpleParse.ParseTreeRoot Then
             iWriter.WriteLine("No tag at position " & iPos)

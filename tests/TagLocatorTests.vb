@@ -43,6 +43,7 @@ Public Class TagLocatorTests
         Assert.Equal({Template.Insert(pos, "<!HERE!>"), "html[0|0|]/body[0|0|]/p[0|3|]/i[0|0|@id=""Y""]", _
             CStr(Template.IndexOf("<i name=""Y"""))}, IO.File.ReadAllLines(out))
         Dim writer As New IO.StringWriter
+        WADTLSimpleParse.BuildTree("x<a/>")
         Call New WADTLContextMenu(New RichTextBox).TestReverseParsing(0, "x<a/>", writer)
         Assert.StartsWith("No tag at position 0", writer.ToString)
     End Sub
