@@ -165,7 +165,7 @@ Friend Class WADTLToken
     Friend Function LocateViaId(ByVal iText As String) As Boolean
         appl.Log.Debug.Assert(HasID, "No information provided", "")
 
-        Dim iRegExText As String = "<" & fullname & "\s+ name=""" & ID & """"
+        Dim iRegExText As String = "<" & fullname & "\s+name=""" & Text.RegularExpressions.Regex.Escape(ID) & """"
         Dim iRegEx As New Text.RegularExpressions.Regex(iRegExText)
         Dim lColl As Text.RegularExpressions.MatchCollection = iRegEx.Matches(iText, StartPos)
         ' Only exactly one match from StartPos counts. Nothing converts to False, so zero or
@@ -184,7 +184,7 @@ Friend Class WADTLToken
     Friend Function LocateViaStartEqualChild(ByVal iText As String, ByVal iStart As Integer) As Boolean
         appl.Log.Debug.Assert(HasID, "No information provided", "")
 
-        Dim iRegExText As String = "<" & fullname & "\s+ name=""" & ID & """"
+        Dim iRegExText As String = "<" & fullname & "\s+name=""" & Text.RegularExpressions.Regex.Escape(ID) & """"
         Dim iRegEx As New Text.RegularExpressions.Regex(iRegExText)
         Dim lColl As Text.RegularExpressions.MatchCollection = iRegEx.Matches(iText, StartPos)
         If lColl.Count = 1 Then
@@ -278,7 +278,7 @@ Friend Class WADTLStrategy1
     '
     Friend Function BestTokenPos(ByVal iList As Collection, ByVal iTExt As String) As Integer
         ' Scans from the last entry backwards, so the latest token with a locatable ID wins.
-        For i As Integer = iList.Count - 1 To 0 Step -1
+        For i As Integer = iList.Count To 1 Step -1
             If DirectCast(iList(i), WADTLToken).HasID AndAlso DirectCast(iList(i), WADTLToken).LocateViaId(iTExt) Then
                 Return i
             End If

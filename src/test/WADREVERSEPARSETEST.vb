@@ -17,16 +17,17 @@ Public Class WADREVERSEPARSETEST
 
         Dim html_doc As String = BExFileServices.FileToStringFN(iFileHTML)
         Call WADTLSimpleParse.BuildTree(html_doc)
-        Dim sw As New IO.StreamWriter(iFileOut)
-        Call sw.WriteLine(html_doc.Insert(ipos, "<!HERE!>"))
-        Dim wrtfc As New WADRTFISColorEditor
-        ' Set through the base type, because the editor's own Text is protected and shadowed. This
-        ' also skips its caret reset.
-        CType(wrtfc, com.sap.bi.et.wad.ui.Forms.RichTextBox).Text = html_doc
-        Dim wtlcm As New WADTLContextMenu(wrtfc)
-        wtlcm.TestReverseParsing(ipos, html_doc, sw)
-        sw.Flush()
-        sw.Close()
+        Using sw As New IO.StreamWriter(iFileOut)
+            Call sw.WriteLine(html_doc.Insert(ipos, "<!HERE!>"))
+            Dim wrtfc As New WADRTFISColorEditor
+            ' Set through the base type, because the editor's own Text is protected and shadowed. This
+            ' also skips its caret reset.
+            CType(wrtfc, com.sap.bi.et.wad.ui.Forms.RichTextBox).Text = html_doc
+            Dim wtlcm As New WADTLContextMenu(wrtfc)
+            wtlcm.TestReverseParsing(ipos, html_doc, sw)
+            sw.Flush()
+            sw.Close()
+        End Using
     End Sub
 
     Public Shared Function TESTTextColoring(ByVal iText As String, Optional ByVal iStartpos As Integer = -1 _
