@@ -71,16 +71,16 @@ Public Class WADTagLocator
     Private Shared Function ParseTLPath(ByVal iTLPath As String) As WADTLToken
 
         Dim currenttl As String
-        Dim chiltdtl As String
+        Dim childtl As String
 
         ' The path splits at the first "/": "a:b[1|2|]/c[0|0|]" yields "a:b[1|2|]" for this token
         ' and parses "c[0|0|]" as its next token.
         If iTLPath.IndexOf("/") <> -1 Then
             currenttl = iTLPath.Substring(0, iTLPath.IndexOf("/"))
-            chiltdtl = iTLPath.Substring(iTLPath.IndexOf("/") + 1)
+            childtl = iTLPath.Substring(iTLPath.IndexOf("/") + 1)
         Else
             currenttl = iTLPath
-            chiltdtl = Nothing
+            childtl = Nothing
         End If
         ' Single quotes are turned into double quotes so both forms match the pattern.
         currenttl = currenttl.Replace("'"c, """"c)
@@ -105,8 +105,8 @@ Public Class WADTagLocator
             ElseIf String.Empty <> lsMatch.Groups(11).Value Then
                 token.NameType = lsMatch.Groups(11).Value
             End If
-            If chiltdtl IsNot Nothing Then
-                token.next = ParseTLPath(chiltdtl)
+            If childtl IsNot Nothing Then
+                token.next = ParseTLPath(childtl)
                 token.next.Parent = token
             Else
                 token.next = Nothing
@@ -168,13 +168,12 @@ Friend Class WADTLToken
         Dim iRegExText As String = "<" & fullname & "\s+name=""" & Text.RegularExpressions.Regex.Escape(ID) & """"
         Dim iRegEx As New Text.RegularExpressions.Regex(iRegExText)
         Dim lColl As Text.RegularExpressions.MatchCollection = iRegEx.Matches(iText, StartPos)
-        ' Only exactly one match from StartPos counts. Nothing converts to False, so zero or
-        ' several matches report not found.
+        ' Only exactly one match from StartPos counts; zero or several matches report not found.
         If lColl.Count = 1 Then
             FoundPos = lColl(0).Index
             Return True
         Else
-            Return Nothing
+            Return False
         End If
 
     End Function
@@ -191,7 +190,7 @@ Friend Class WADTLToken
             FoundPos = lColl(0).Index
             Return True
         Else
-            Return Nothing
+            Return False
         End If
 
     End Function
@@ -213,46 +212,39 @@ Friend Class WADTLStrategy2
             Return iParseTree
         End If
 
-        Dim ParseTree As WADTLSimpleParseToken
         Dim result As WADTLSimpleParseToken
-        Dim token As WADTLToken
 
-
-        token = iTLPath
-        ParseTree = iParseTree
-        result = ParseTree.GetViaNthSibling(token)
+        result = iParseTree.GetViaNthSibling(iTLPath)
         If result IsNot Nothing Then
             Dim trytoken As WADTLSimpleParseToken
 
-            trytoken = GetToken(token.next, result)
+            trytoken = GetToken(iTLPath.next, result)
             If trytoken IsNot Nothing Then
                 Return trytoken
             End If
         End If
 
-        result = ParseTree.GetViaNthChild(token)
+        result = iParseTree.GetViaNthChild(iTLPath)
         If result IsNot Nothing Then
             Dim trytoken As WADTLSimpleParseToken
 
-            trytoken = GetToken(token.next, result)
+            trytoken = GetToken(iTLPath.next, result)
             If trytoken IsNot Nothing Then
                 Return trytoken
             End If
         End If
-        result = ParseTree.GetViaAnyChild(token)
+        result = iParseTree.GetViaAnyChild(iTLPath)
         If result IsNot Nothing Then
             Dim trytoken As WADTLSimpleParseToken
 
-            trytoken = GetToken(token.next, result)
+            trytoken = GetToken(iTLPath.next, result)
             If trytoken IsNot Nothing Then
                 Return trytoken
             End If
         End If
 
-        If token.next Is Nothing Then Return Nothing
-
-        If token.next Is Nothing Then Return Nothing
-        Return GetToken(token.next, ParseTree)
+        If iTLPath.next Is Nothing Then Return Nothing
+        Return GetToken(iTLPath.next, iParseTree)
     End Function
 End Class
 '
@@ -276,10 +268,10 @@ Friend Class WADTLStrategy1
         Return False
     End Function
     '
-    Friend Function BestTokenPos(ByVal iList As Collection, ByVal iTExt As String) As Integer
+    Friend Function BestTokenPos(ByVal iList As Collection, ByVal iText As String) As Integer
         ' Scans from the last entry backwards, so the latest token with a locatable ID wins.
         For i As Integer = iList.Count To 1 Step -1
-            If DirectCast(iList(i), WADTLToken).HasID AndAlso DirectCast(iList(i), WADTLToken).LocateViaId(iTExt) Then
+            If DirectCast(iList(i), WADTLToken).HasID AndAlso DirectCast(iList(i), WADTLToken).LocateViaId(iText) Then
                 Return i
             End If
 
