@@ -82,16 +82,16 @@ Partial Public Class WADMDItemTextNavigator
 
             If mditemlocations IsNot Nothing Then
                 For Each mditemlocation As WADXMLToMDITemLocationService.WADMDItemLocation In mditemlocations
-                    Dim ikey As String
+                    Dim itext As String
                     Try
                         Select Case (mditemlocation.OBJECTCAT)
                             Case "command"
-                                ikey = "command:" & mditemlocation.MDITEMTYPE
+                                itext = "command:" & mditemlocation.MDITEMTYPE
                             Case "data_provider", "item"
                                 If mditemlocation.ID <> String.Empty Then
-                                    ikey = mditemlocation.ID
+                                    itext = mditemlocation.ID
                                 Else
-                                    ikey = mditemlocation.MDITEMTYPE & ":" & mditemlocation.ID
+                                    itext = mditemlocation.MDITEMTYPE & ":" & mditemlocation.ID
                                 End If
                             Case Else
                                 appl.Log.Trace.Fail("Unkown Itemcat" & mditemlocation.OBJECTCAT, "")
@@ -104,7 +104,7 @@ Partial Public Class WADMDItemTextNavigator
                         If iTagLocStr Is Nothing Or iTagLocStr = "" Then
                             Continue For
                         End If
-                        .Add(-1, iTagLocStr, ikey, iimage, mditemlocation.DEPTH)
+                        .Add(-1, iTagLocStr, itext, iimage, mditemlocation.DEPTH)
 
                     Catch ex As Xml.XmlException
                         appl.Log.Debug.Exception("$ Error During AddItemTagtoCombo", ex)
